@@ -6,11 +6,6 @@ Partial Public Class Queries
 #Region "selectdata"
 
 
-    Private Function SqlText(ByVal sValue As String) As String
-        If sValue Is Nothing Then Return sValue
-        Return sValue.Replace("'", "''")
-    End Function
-
     Public Function Ins_Ind_Unit_Subval_lng(ByVal sType As String, ByVal sLngCode As String) As String
         Dim strSql As String
         Dim strConst As String = "'#'"

@@ -193,13 +193,5 @@ Partial Public Class Queries
         Return _SQLString
     End Function
 
-    ''' <summary>
-    ''' Doubles single quotes for SQL literals, so "Côte d'Ivoire" becomes "Côte d''Ivoire". Nothing
-    ''' becomes an empty string and compares as ''.
-    ''' </summary>
-    Private Shared Function QuoteText(ByVal sValue As String) As String
-        If sValue Is Nothing Then Return String.Empty
-        Return sValue.Replace("'", "''")
-    End Function
     
 End Class

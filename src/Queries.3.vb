@@ -1,10 +1,5 @@
 Partial Public Class Queries
 
-    Private Function SqlText(ByVal sValue As String) As String
-        If sValue Is Nothing Then Return sValue
-        Return sValue.Replace("'", "''")
-    End Function
-
 #Region "             'AREA"
 
 

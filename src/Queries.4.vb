@@ -3,11 +3,6 @@ Option Explicit On
 
 Partial Public Class Queries
 
-    Private Shared Function SqlText(ByVal value As String) As String
-        If value Is Nothing Then Return value
-        Return value.Replace("'", "''")
-    End Function
-
     Public Function DB_Delete_Area_Map_Layer(ByVal eTableType As TableType, ByVal sNId As String, Optional ByVal iNID2 As Integer = -1)
         If eTableType = Queries.TableType.AREA_MAP Then
             _SQLString = "DELETE * FROM [" & msTblPrefix & "Area_Map] Where Area_NID=" & sNId & " AND Feature_Layer=false"
