@@ -348,7 +348,10 @@ Partial Public Class Queries
 
             Dim strSQLString As String = "Insert Into " & TablePrefix & "Data(IUSNID,TimePeriod_NId,Area_Nid,Source_Nid,Data_Value,Footnote_Nid"
             If sStart_date.Length <> 0 Then
-                strSQLString = strSQLString & ",Start_Date,End_Date"
+                strSQLString = strSQLString & ",Start_Date"
+            End If
+            If sEnd_Date.Length <> 0 Then
+                strSQLString = strSQLString & ",End_Date"
             End If
             If sDenominator.Length <> 0 Then
                 strSQLString = strSQLString & ",Data_Denominator)"

@@ -93,11 +93,11 @@ Partial Public Class Queries
         ' incomplete statement. A record used by several IUS rows is returned once per row.
         Select Case iVal
             Case 1
-                _SQLString &= TablePrefix & "Indicator" & mlngTbl_Suffix & " I," & TablePrefix & "Indicator_Unit_Subgroup" & mlngTbl_Suffix & " IUS Where I.Indicator_Nid = IUS.Indicator_Nid "
+                _SQLString &= TablePrefix & "Indicator" & mlngTbl_Suffix & " I," & TablePrefix & "Indicator_Unit_Subgroup IUS Where I.Indicator_Nid = IUS.Indicator_Nid "
             Case 2
-                _SQLString &= TablePrefix & "Unit" & mlngTbl_Suffix & " U, " & TablePrefix & "Indicator_Unit_Subgroup" & mlngTbl_Suffix & " IUS Where U.Unit_Nid = IUS.Unit_Nid "
+                _SQLString = "Select U.* From " & TablePrefix & "Unit" & mlngTbl_Suffix & " U, " & TablePrefix & "Indicator_Unit_Subgroup IUS Where U.Unit_Nid = IUS.Unit_Nid "
             Case 3
-                _SQLString &= TablePrefix & "Subgroup_Vals" & mlngTbl_Suffix & " SG, " & TablePrefix & "Indicator_Unit_Subgroup" & mlngTbl_Suffix & " IUS Where SG.Subgroup_Val_Nid = IUS.Subgroup_Val_Nid "
+                _SQLString = "Select SG.* From " & TablePrefix & "Subgroup_Vals" & mlngTbl_Suffix & " SG, " & TablePrefix & "Indicator_Unit_Subgroup IUS Where SG.Subgroup_Val_Nid = IUS.Subgroup_Val_Nid "
         End Select
         Return _SQLString
 

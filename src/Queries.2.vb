@@ -30,11 +30,12 @@ Partial Public Class Queries
                         & TablePrefix & "Indicator_Unit_Subgroup IUG"
 
         If bShowius Then
-            sSQL = sSQL & " Where IUG.IUSNId in(" & sIndicatorID & ")"
+            sSQL = sSQL & " Where IUG.IUSNId in(" & sIndicatorID & ") and IUG.Indicator_Nid = I.Indicator_NId"
         Else
             sSQL = sSQL & " Where I.Indicator_NID in(" & sIndicatorID & ")" _
                 & " and I.Indicator_Nid = IUG.Indicator_Nid"
         End If
+        sSQL = sSQL & " and U.Unit_Nid = IUG.Unit_Nid and SG.Subgroup_Val_NId = IUG.Subgroup_Val_NId"
         Return sSQL
     End Function
 
@@ -234,7 +235,7 @@ Partial Public Class Queries
                & " And IUS.Unit_NID=" & iUnitNid _
                & " And SubGroup_Val_Nid=" & iSubValue
         End If
-        If sWhereField.Length > 0 Then _SQLString = _SQLString & "And " & sWhereField
+        If sWhereField.Length > 0 Then _SQLString = _SQLString & " And " & sWhereField
 
         Return _SQLString
 
@@ -330,7 +331,7 @@ Partial Public Class Queries
             _SQLString = "INSERT INTO [" & msTblPrefix & "Indicator_Unit_SubGroup ] (Indicator_Nid,Unit_Nid,SubGroup_Val_Nid)" _
                          & " Values(" & iIndNid & "," & iUnitNid & "," & iSubGroupValNid & ")"
         Else
-            _SQLString = "Update [" & msTblPrefix & "Indicator_Unit_SubGroup" & mlngTbl_Suffix & "] " _
+            _SQLString = "Update [" & msTblPrefix & "Indicator_Unit_SubGroup] " _
                         & " Set Indicator_Nid=" & iIndNid & ", Unit_Nid=" & iUnitNid & ", SubGroup_Val_Nid=" & iSubGroupValNid _
                         & " where IUSNID=" & iIUSNID
         End If
@@ -361,7 +362,7 @@ Partial Public Class Queries
 
     Public Function Delete_IUS(Optional ByVal sIndNids As String = "", Optional ByVal sUnitNids As String = "", Optional ByVal sSGNIds As String = "") As String
         Dim sSQL As String
-        sSQL = "Delete From [" & msTblPrefix & "Indicator" & mlngTbl_Suffix & "] IUS"
+        sSQL = "Delete From [" & msTblPrefix & "Indicator_Unit_Subgroup] IUS"
         If sIndNids.Length > 0 Then
             sSQL = sSQL & " Where IUS.Indicator_NID in (" & sIndNids & ")"
         ElseIf sUnitNids.Length > 0 Then

@@ -160,7 +160,7 @@ Partial Public Class Queries
     Public Function validate_displayRecMatchTOTempdata(ByVal sTblPrefix As String, ByVal lngCode As String)
 
         _SQLString = "SELECT I.Indicator_Name, U.Unit_Name, S.Subgroup_Val as Subgroup, T.TimePeriod , A.Area_Name, IC.IC_Name as Source"
-        _SQLString &= " FROM ((( " & msTblPrefix & "Unit" & lngCode & " U INNER JOIN (((tempDATA INNER JOIN " & sTblPrefix & "Area" & lngCode & " A ON tempDATA.Area_Nid = A.Area_NId) "
+        _SQLString &= " FROM ((( " & sTblPrefix & "Unit" & lngCode & " U INNER JOIN (((tempDATA INNER JOIN " & sTblPrefix & "Area" & lngCode & " A ON tempDATA.Area_Nid = A.Area_NId) "
         _SQLString &= " INNER JOIN " & sTblPrefix & "TimePeriod T ON tempDATA.TimePeriod_nid = T.TimePeriod_NId) INNER JOIN "
         _SQLString &= sTblPrefix & "Indicator_Unit_Subgroup IUS ON tempDATA.iusnid = IUS.IUSNId) ON U.Unit_NId = IUS.Unit_NId) "
         _SQLString &= " INNER JOIN " & sTblPrefix & "Subgroup_Vals" & lngCode & " S ON IUS.Subgroup_Val_NId = S.Subgroup_Val_NId) "

@@ -110,7 +110,7 @@ Partial Public Class Queries
                     _SQLString = _SQLString & " Where AREA_Nid = " & sTargetIndicatorId
                 End If
             Case "IUS"
-                _SQLString = _SQLString & "_Ius set mName = '" & EscapeLiteral(sIndicatorName) & "' Where IUS_Nid = " & (sTargetIndicatorId)
+                _SQLString = _SQLString & "_Ius set mName = '" & EscapeLiteral(sIndicatorName) & "' Where IUSNId = " & (sTargetIndicatorId)
         End Select
         Return _SQLString
 
@@ -228,10 +228,9 @@ Partial Public Class Queries
 #End Region
 
     Public Function Bulk_Delete() As String
-        _SQLString = "Delete * From " & TablePrefix & "Data INNER JOIN _Data ON (" & TablePrefix & "Data.TimePeriod_NId " _
+        _SQLString = "Delete " & TablePrefix & "Data.* From " & TablePrefix & "Data INNER JOIN _Data ON (" & TablePrefix & "Data.TimePeriod_NId " _
                             & "= [_Data].TimePeriod_NId) AND (" & TablePrefix & "Data.Source_NId = [_Data].Source_NId) And " _
-                            & "(" & TablePrefix & "Data.Area_NId = [_Data].Area_NId) AND (" & TablePrefix & "Data.IUSNId = [_Data].IUSNId) " _
-                            & "SET " & TablePrefix & "Data.Data_value =[_Data].Data_value"
+                            & "(" & TablePrefix & "Data.Area_NId = [_Data].Area_NId) AND (" & TablePrefix & "Data.IUSNId = [_Data].IUSNId)"
         Return _SQLString
     End Function
 
@@ -310,11 +309,7 @@ Partial Public Class Queries
     End Function
 
     Public Function CompareIUS(ByVal sIndicator As String, ByVal sUNIT As String, ByVal sSub As String, ByVal bGid As Boolean)
-        If bGid Then
-            _SQLString = "Select IUS_Nid From " & TablePrefix & "Indicator_Unit_Subgroup IUS," & TablePrefix & _
-                    "Indicator" & mlngTbl_Suffix & "I," & TablePrefix & "Unit" & mlngTbl_Suffix & " U," & TablePrefix & _
-                    "Subgroup_Vals" & mlngTbl_Suffix & " S Where "
-        End If
+        Return Get_OnlyIUS_Names(sIndicator, sUNIT, sSub, If(bGid, IDType.GIDs, IDType.NAMEs))
     End Function
 
     Public Function Create_TempTableIUS(ByVal bTable As Boolean, ByVal bForDBImp As Boolean) As String
@@ -383,7 +378,7 @@ Partial Public Class Queries
 
     Public Function GetIUSFrom_IUSUM(ByVal sIndName As String, ByVal sUnitname As String, ByVal sSubName As String) As String
         _SQLString = "Select * From _IUSUM Where MindName = '" & EscapeLiteral(sIndName) & "' and MUnitName = '" & EscapeLiteral(sUnitname) & "' and" _
-                    & " MSubName = '" & EscapeLiteral(sSubName) & "'"
+                    & " MSGName = '" & EscapeLiteral(sSubName) & "'"
         Return _SQLString
     End Function
 
@@ -471,7 +466,7 @@ Partial Public Class Queries
     Public Function CreateTempICIusTable(ByVal dDataBasePath As String) As String
         Dim sqlstring As String = String.Empty
 
-        sqlstring = " SELECT S.IC_Name, L_ICIUS.IC_NId, L_ICIUS.IUSNId, L_ICIUS.RecommendedSource, S.MNId, TIUS.IUSNID " _
+        sqlstring = " SELECT S.IC_Name, L_ICIUS.IC_NId, L_ICIUS.IUSNId, L_ICIUS.RecommendedSource, S.MNId, TIUS.Mapped AS TIUS_IUSNID " _
                     & "  INTO TEMP_IC_IUS "
         sqlstring = sqlstring & " FROM gtempIUSMapped AS TIUS INNER JOIN (_Source AS S INNER JOIN lnk_IC_IUS AS L_ICIUS ON S.IC_NId = L_ICIUS.IC_NId) ON TIUS.IUSNID = L_ICIUS.IUSNId "
         sqlstring = sqlstring & " WHERE (((S.Mapped)=True   and  S.SrcDBName='" & EscapeLiteral(dDataBasePath) & "'));"

@@ -26,9 +26,10 @@ Partial Public Class Queries
     Public Function UpdateArea(ByVal iAreaTargetNID As Integer, Optional ByVal sAreaName As String = "", Optional ByVal sAreaID As String = "") As String
         _SQLString = "Update _Area Set "
         If sAreaName.Length <> 0 Then
-            _SQLString = _SQLString & " MName = '" & SqlText(sAreaName) & "',"
+            _SQLString = _SQLString & " MName = '" & SqlText(sAreaName) & "'"
         End If
         If sAreaID.Length <> 0 Then
+            If sAreaName.Length <> 0 Then _SQLString = _SQLString & ","
             _SQLString = _SQLString & " MNID = '" & SqlText(sAreaID) & "'"
         End If
         _SQLString = _SQLString & " Where Area_Nid = " & iAreaTargetNID

@@ -2,7 +2,7 @@ Partial Public Class Queries
 
     Private _SQLString As String
     Private msTblPrefix As String
-    Private mlngTbl_Suffix As String = "en"
+    Private mlngTbl_Suffix As String = "_en"
 
     Public Property TablePrefix() As String
         Get
@@ -280,7 +280,10 @@ Partial Public Class Queries
         If eQueryType = QueryType.Insert Then
             sQuery = "Insert Into " & TablePrefix & "Data(IUSNID,TimePeriod_NId,Area_Nid,Source_Nid,Data_Value,Footnote_Nid"
             If sStart_date.Length <> 0 Then
-                sQuery = sQuery & ",Start_Date,End_Date"
+                sQuery = sQuery & ",Start_Date"
+            End If
+            If sEnd_Date.Length <> 0 Then
+                sQuery = sQuery & ",End_Date"
             End If
             If sDenominator.Length <> 0 Then
                 sQuery = sQuery & ",Data_Denominator)"
