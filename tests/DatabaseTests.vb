@@ -2,6 +2,18 @@
 Public Class DatabaseTests
 
     <Fact>
+    Public Sub RegistersAnAvailableDatabase()
+        Assert.Equal("Insert into DB_Available_Databases(AvlDB_Name,AvlDB_Prefix)  Values('World','WD')",
+                     NewQueries().UpdateDB_Insert_newDBName("World", "WD"))
+    End Sub
+
+    <Fact>
+    Public Sub TrimsClassificationsOutsideTheSelection()
+        Assert.Equal("DELETE FROM UT_Indicator_Classifications_en where IC_NID not in (1,2) and  IC_Parent_NId not in (1,2) and IC_Type <> 'SR' ",
+                     CStr(NewQueries().SPT_Delete_IC_NId("1,2", False)))
+    End Sub
+
+    <Fact>
     Public Sub ValidationNamesEveryTableWithTheGivenPrefix()
         Dim sSQL As String = NewQueries().validate_displayRecMatchTOTempdata("XX_", "_fr")
         Assert.Contains(" FROM ((( XX_Unit_fr U INNER JOIN (((tempDATA INNER JOIN XX_Area_fr A ", sSQL)

@@ -8,6 +8,25 @@ Public Class IndicatorTests
     End Sub
 
     <Fact>
+    Public Sub SearchesUnitsByName()
+        Assert.Equal("SELECT  U.Unit_NId, U.Unit_Name, U.Unit_Global, U.Unit_GId  FROM [UT_Unit_en] U  Where U.Unit_Name like('%Num%') ORDER BY U.Unit_Name",
+                     NewQueries().Get_UnitInfo_IDs("Num", Queries.IDType.SEARCH))
+    End Sub
+
+    <Fact>
+    Public Sub AddsASubgroupValueWithTheDimensionsGiven()
+        Assert.Equal("INSERT INTO [UT_Subgroup_Vals_en]  (Subgroup_Val, Subgroup_Val_GId, Subgroup_Val_Global, Subgroup_val_Sex, Subgroup_Val_Age) Values('Female 0-4','SG1',True,2, 3)",
+                     NewQueries().DB_InsertUpdate_SubGroupVal(Queries.QueryType.Insert, "Female 0-4", "SG1", True, 3, 2, -1, -1))
+    End Sub
+
+    <Fact>
+    Public Sub CopiesIUSClassificationsThroughTempTables()
+        Dim oQueries As Queries = NewQueries()
+        Assert.Equal("select * into temp_ius from  UT_Indicator_Unit_Subgroup where iusnid in (1,2)", CStr(oQueries.Create_TempTBL_IUS("1,2")))
+        Assert.Equal("insert into UT_Indicator_Classifications_IUS(IC_NId,IUSNId)  values(3,7 )", CStr(oQueries.update_ICNIDAndIUSNid("7", "3")))
+    End Sub
+
+    <Fact>
     Public Sub DeletesIUSRowsFromTheIUSTable()
         Assert.Equal("Delete From [UT_Indicator_Unit_Subgroup] IUS Where IUS.Indicator_NID in (1,2)", NewQueries().Delete_IUS("1,2"))
     End Sub
