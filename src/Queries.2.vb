@@ -65,9 +65,9 @@ Partial Public Class Queries
                                      Optional ByVal bUpdate As Boolean = False, Optional ByVal Lng As String = "") As String
         If Lng.Length = 0 Then Lng = mlngTbl_Suffix
         If bUpdate Then
-            Return "Update " & TablePrefix & "FootNote" & Lng & " Set Footnote = '" & sFootnotevalue & "' Where Footnote_Nid =" & iFootnote_nid
+            Return "Update " & TablePrefix & "FootNote" & Lng & " Set Footnote = '" & QuoteText(sFootnotevalue) & "' Where Footnote_Nid =" & iFootnote_nid
         Else
-            Return "Insert Into " & TablePrefix & "FootNote" & Lng & "(Footnote) Values('" & sFootnotevalue & "')"
+            Return "Insert Into " & TablePrefix & "FootNote" & Lng & "(Footnote) Values('" & QuoteText(sFootnotevalue) & "')"
         End If
     End Function
 
@@ -216,7 +216,7 @@ Partial Public Class Queries
         End If
 
         If sSearch.Length > 0 Then
-            _SQLString = _SQLString & " And I.Indicator_Name like('%" & sSearch & "%') "
+            _SQLString = _SQLString & " And I.Indicator_Name like('%" & QuoteText(sSearch) & "%') "
         End If
         If sItmSortOrder.Length > 0 Then
             _SQLString = _SQLString & " Order By " & sItmSortOrder
@@ -250,15 +250,15 @@ Partial Public Class Queries
                     & " And IUS.SubGroup_Val_Nid=SG.SubGroup_Val_Nid "
         If eIDType = IDType.NAMEs Then
             _SQLString = _SQLString _
-               & " AND I.Indicator_Name='" & sInd & "' " _
-               & " AND U.Unit_Name='" & sUnit & "' " _
-               & " AND SG.Subgroup_Val='" & sSGVal & "' "
+               & " AND I.Indicator_Name='" & QuoteText(sInd) & "' " _
+               & " AND U.Unit_Name='" & QuoteText(sUnit) & "' " _
+               & " AND SG.Subgroup_Val='" & QuoteText(sSGVal) & "' "
 
         ElseIf eIDType = IDType.GIDs Then
             _SQLString = _SQLString _
-               & " AND I.Indicator_GId='" & sInd & "' " _
-               & " AND U.Unit_GId='" & sUnit & "' " _
-               & " AND SG.Subgroup_Val_GId ='" & sSGVal & "' "
+               & " AND I.Indicator_GId='" & QuoteText(sInd) & "' " _
+               & " AND U.Unit_GId='" & QuoteText(sUnit) & "' " _
+               & " AND SG.Subgroup_Val_GId ='" & QuoteText(sSGVal) & "' "
         End If
         Return _SQLString
 
@@ -414,7 +414,7 @@ Partial Public Class Queries
             ElseIf eIDType = IDType.NAMEs Then
                 _SQLString = _SQLString & " Where U.Unit_Name in(" & sIDs & ")"
             ElseIf eIDType = IDType.SEARCH Then
-                _SQLString = _SQLString & " Where U.Unit_Name like('%" & sIDs & "%')"
+                _SQLString = _SQLString & " Where U.Unit_Name like('%" & QuoteText(sIDs) & "%')"
             End If
         End If
         _SQLString = _SQLString & " ORDER BY U.Unit_Name"
@@ -424,24 +424,24 @@ Partial Public Class Queries
     Public Function DB_InsertUpdate_Unit(ByVal eQueryType As QueryType, ByVal sUnitName As String, ByVal sUnitGid As String, ByVal bUnitGlobal As Boolean, Optional ByVal sWhereFld As String = "", Optional ByVal sWhereFldVal As String = "") As String
         If eQueryType = QueryType.Insert Then
             _SQLString = "INSERT INTO [" & msTblPrefix & "Unit" & mlngTbl_Suffix & "] " _
-                & " (Unit_Name,Unit_GId,Unit_Global) Values('" & sUnitName & "','" & sUnitGid & "'," _
+                & " (Unit_Name,Unit_GId,Unit_Global) Values('" & QuoteText(sUnitName) & "','" & QuoteText(sUnitGid) & "'," _
                 & bUnitGlobal & ")"
         Else
             _SQLString = "UPDATE [" & msTblPrefix & "Unit" & mlngTbl_Suffix & "]" _
-                & " set Unit_Name='" & sUnitName & "', " _
-                & " Unit_GId='" & sUnitGid & "', Unit_Global=" & bUnitGlobal
+                & " set Unit_Name='" & QuoteText(sUnitName) & "', " _
+                & " Unit_GId='" & QuoteText(sUnitGid) & "', Unit_Global=" & bUnitGlobal
 
             If sWhereFld = "" Then
-                _SQLString = _SQLString & " WHERE Unit_GId='" & sUnitGid & "'"
+                _SQLString = _SQLString & " WHERE Unit_GId='" & QuoteText(sUnitGid) & "'"
             Else
-                _SQLString = _SQLString & " WHERE " & sWhereFld & "='" & sWhereFldVal & "'"
+                _SQLString = _SQLString & " WHERE " & sWhereFld & "='" & QuoteText(sWhereFldVal) & "'"
             End If
         End If
         Return _SQLString
     End Function
 
     Public Function DB_Delete_Unit(ByVal sGid As String) As String
-        _SQLString = "DELETE * FROM [" & msTblPrefix & "Unit" & mlngTbl_Suffix & "] WHERE Unit_GId='" & sGid & "'"
+        _SQLString = "DELETE * FROM [" & msTblPrefix & "Unit" & mlngTbl_Suffix & "] WHERE Unit_GId='" & QuoteText(sGid) & "'"
         Return _SQLString
     End Function
 #End Region

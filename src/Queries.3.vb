@@ -21,7 +21,7 @@ Partial Public Class Queries
         _SQLString = _SQLString & " WHERE 1=1 "
 
         If sIDs.Length > 0 Then
-            If eIDType = IDType.AREA_NID Then
+            If eIDType = IDType.AREA_NID Or eIDType = IDType.NIDs Then
                 _SQLString = _SQLString & " AND A.Area_NId in(" & sIDs & ")"
             ElseIf eIDType = IDType.LAYER_NID Then
                 _SQLString = _SQLString & " AND AM.Layer_NId in(" & sIDs & ")"
@@ -41,6 +41,7 @@ Partial Public Class Queries
                         Optional ByVal sOrderBy As IDType = IDType.LAYER_NID) As String
 
         _SQLString = "SELECT  AML.* FROM " & msTblPrefix & "Area_Map_Layer AS AML"
+        If sIDs.Length > 0 Then _SQLString = _SQLString & " WHERE AML.Layer_NId in(" & sIDs & ")"
 
         Select Case sOrderBy
             Case IDType.LAYER_NID
@@ -188,7 +189,7 @@ Partial Public Class Queries
         _SQLString = _SQLString & " WHERE 1=1 "
 
         If sIDs.Length > 0 Then
-            If eIDType = IDType.AREA_NID Then
+            If eIDType = IDType.AREA_NID Or eIDType = IDType.NIDs Then
                 _SQLString = _SQLString & " AND A.Area_NId in(" & sIDs & ")"
             ElseIf eIDType = IDType.LAYER_NID Then
                 _SQLString = _SQLString & " AND AM.Layer_NId in(" & sIDs & ")"
@@ -211,7 +212,7 @@ Partial Public Class Queries
             " WHERE AM.Area_NId=A.Area_NId "
 
         If sIDs.Length > 0 Then
-            If eIDType = IDType.AREA_NID Then
+            If eIDType = IDType.AREA_NID Or eIDType = IDType.NIDs Then
                 _SQLString = _SQLString & " AND A.Area_NId in(" & sIDs & ")"
             ElseIf eIDType = IDType.LAYER_NID Then
                 _SQLString = _SQLString & " AND AM.Layer_NId in(" & sIDs & ")"

@@ -321,7 +321,7 @@ Partial Public Class Queries
     End Function
 
     Public Function Get_RegistryLanguages(ByVal sTblPrefix As String) As String
-        _SQLString = "SELECT Language_Code FROM " & msTblPrefix & "Language "
+        _SQLString = "SELECT Language_Code FROM " & sTblPrefix & "Language "
         Return _SQLString
     End Function
 

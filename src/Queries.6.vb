@@ -101,7 +101,7 @@ Partial Public Class Queries
         Return _SQLString
     End Function
     Public Function validate_NotValidSource(ByVal sTblPrefix As String, ByVal slngCode As String)
-        _SQLString = "SELECT IC_Name as 'Source Name' ,IC_Gid as 'Source GID' FROM " & sTblPrefix & "Indicator_Classifications" & slngCode & "    where (not  instr(ic_name,'_')  or ic_name is null )  and ic_type ='SR' "
+        _SQLString = "SELECT IC_Name as 'Source Name' ,IC_Gid as 'Source GID' FROM " & sTblPrefix & "Indicator_Classifications" & slngCode & "    where (instr(ic_name,'_') = 0  or ic_name is null )  and ic_type ='SR' "
         Return _SQLString
     End Function
     Public Function Validate_SourceNotInData(ByVal sTblPrefix As String, ByVal slngCode As String)

@@ -137,7 +137,7 @@ Partial Public Class Queries
                         " AND ([_Data].Area_NId = DD.Area_NId) AND " & _
                         " ([_Data].FootNote_NId = DD.FootNote_NId) AND" & _
                         " ([_Data].Source_NId = DD.Source_NId)) " & _
-                        " ON N.Data_NId = DD.Data_NId" & _
+                        " ON N.Data_NId = [_Data].Data_NId" & _
                         " SET N.Data_NId = DD.Data_Nid;"
         Return _SQLString
 

@@ -47,12 +47,12 @@ Partial Public Class Queries
             ElseIf eIDType = IDType.NID_NOT_IN Then
                 _SQLString = _SQLString & " Where I.Indicator_NId Not in(" & sIDs & ")"
             ElseIf eIDType = IDType.SEARCH Then
-                _SQLString = _SQLString & " Where I.Indicator_Name like('%" & sIDs & "%')"
+                _SQLString = _SQLString & " Where I.Indicator_Name like('%" & SqlText(sIDs) & "%')"
             End If
 
         End If
         If sNotInIN.Length > 0 Then
-            _SQLString = _SQLString & " and I.Indicator_NId Not in(" & sNotInIN & ")"
+            _SQLString = _SQLString & If(sIDs.Length > 0, " and", " Where") & " I.Indicator_NId Not in(" & sNotInIN & ")"
         End If
         _SQLString = _SQLString & " ORDER BY I.Indicator_Name"
 
@@ -60,11 +60,11 @@ Partial Public Class Queries
     End Function
     Public Function DB_InsertUpdate_Indicator(ByVal eQueryType As QueryType, ByVal sIndName As String, ByVal sIndGid As String, ByVal sIndInfo As String, ByVal sIndGlobal As Boolean, Optional ByVal sWhereFld As String = "", Optional ByVal sWhereFldVal As String = "") As String
         If eQueryType = QueryType.Insert Then
-            _SQLString = "INSERT INTO [" & msTblPrefix & "Indicator" & mlngTbl_Suffix & "]  (Indicator_Name,Indicator_GId, Indicator_Info,Indicator_Global) Values('" & sIndName & "','" & sIndGid & "','" & sIndInfo & "'," & sIndGlobal & ")"
+            _SQLString = "INSERT INTO [" & msTblPrefix & "Indicator" & mlngTbl_Suffix & "]  (Indicator_Name,Indicator_GId, Indicator_Info,Indicator_Global) Values('" & SqlText(sIndName) & "','" & SqlText(sIndGid) & "','" & SqlText(sIndInfo) & "'," & sIndGlobal & ")"
         Else
-            _SQLString = "UPDATE [" & msTblPrefix & "Indicator" & mlngTbl_Suffix & "] set Indicator_Name='" & sIndName & "',  Indicator_GId='" & sIndGid & "', Indicator_Info='" & sIndInfo & "', Indicator_Global=" & sIndGlobal
+            _SQLString = "UPDATE [" & msTblPrefix & "Indicator" & mlngTbl_Suffix & "] set Indicator_Name='" & SqlText(sIndName) & "',  Indicator_GId='" & SqlText(sIndGid) & "', Indicator_Info='" & SqlText(sIndInfo) & "', Indicator_Global=" & sIndGlobal
             If sWhereFld = "" Then
-                _SQLString = _SQLString & " WHERE Indicator_GId='" & sIndGid & "'"
+                _SQLString = _SQLString & " WHERE Indicator_GId='" & SqlText(sIndGid) & "'"
             Else
                 _SQLString = _SQLString & " WHERE " & sWhereFld & "=" & sWhereFldVal
             End If
@@ -74,7 +74,7 @@ Partial Public Class Queries
     End Function
 
     Public Function DB_Delete_Indicator(ByVal sIndGid As String) As String
-        _SQLString = "DELETE * FROM [" & msTblPrefix & "Indicator" & mlngTbl_Suffix & "] WHERE Indicator_GId='" & sIndGid & "'"
+        _SQLString = "DELETE * FROM [" & msTblPrefix & "Indicator" & mlngTbl_Suffix & "] WHERE Indicator_GId='" & SqlText(sIndGid) & "'"
         Return _SQLString
     End Function
     Public Function DB_Delete_IndicatorByNID(ByVal sIndicator_NID As String) As String
@@ -82,10 +82,10 @@ Partial Public Class Queries
         Return _SQLString
     End Function
     Public Function DB_Update_Indicator_Info(ByVal sINFo As String, ByVal sID As String, Optional ByVal eIDType As IDType = IDType.NIDs) As String
-        _SQLString = "UPDATE " & msTblPrefix & "Indicator" & mlngTbl_Suffix & " set Indicator_Info='" & sINFo & "'  WHERE "
+        _SQLString = "UPDATE " & msTblPrefix & "Indicator" & mlngTbl_Suffix & " set Indicator_Info='" & SqlText(sINFo) & "'  WHERE "
         Select Case eIDType
             Case IDType.GIDs
-                _SQLString = _SQLString & "Indicator_GId='" & sID & "'"
+                _SQLString = _SQLString & "Indicator_GId='" & SqlText(sID) & "'"
                 Exit Select
             Case IDType.NIDs
                 _SQLString = _SQLString & "Indicator_NId=" & sID

@@ -123,7 +123,7 @@ Partial Public Class Queries
             If sWhereFld = "" Then
                 _SQLString &= " WHERE Subgroup_Val_GId='" & ToSqlLiteralText(sSGVGid) & "'"
             Else
-                Me._SQLString &= " WHERE " & sWhereFld & "=" & sWhereFldVal
+                Me._SQLString &= " WHERE " & sWhereFld & "='" & ToSqlLiteralText(sWhereFldVal) & "'"
             End If
         End If
         Return _SQLString

@@ -8,6 +8,14 @@ Public Class AreaTests
     End Sub
 
     <Fact>
+    Public Sub ListsLayersAndAreaMapLayersOfTheIdsGiven()
+        Dim oQueries As Queries = NewQueries()
+        Assert.Equal("SELECT  AML.* FROM UT_Area_Map_Layer AS AML WHERE AML.Layer_NId in(1,2) ORDER BY AML.Layer_NId ", oQueries.DT_GetLayerInfo("1,2"))
+        Assert.EndsWith(" WHERE 1=1  AND A.Area_NId in(1,2) ORDER BY AM.Layer_NId ", oQueries.DT_GetAreaMapLayerInfo("1,2"))
+        Assert.EndsWith(" WHERE 1=1  AND AM.Layer_NId in(3) ORDER BY AM.Layer_NId ", oQueries.DT_GetAreaMapLayerInfo("3", Queries.IDType.LAYER_NID))
+    End Sub
+
+    <Fact>
     Public Sub DeletesLayerMetadata()
         Assert.Equal("DELETE * FROM [UT_Area_Map_Metadata_en] Where Layer_NID in (4,5)",
                      CStr(NewQueries().DB_Delete_Area_Map_Layer(Queries.TableType.AREA_MAP_METADATA, "4,5")))

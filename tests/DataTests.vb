@@ -16,6 +16,7 @@ Public Class DataTests
     <Fact>
     Public Sub AddsAFootnote()
         Assert.Equal("Insert Into UT_FootNote_en(Footnote) Values('Estimate')", NewQueries().Insert_Footnotes("Estimate"))
+        Assert.Equal("Update UT_FootNote_en Set Footnote = 'Ministry''s estimate' Where Footnote_Nid =3", NewQueries().Insert_Footnotes("Ministry's estimate", 3, True))
     End Sub
 
     <Fact>

@@ -11,6 +11,11 @@ Public Class NotesTests
     End Sub
 
     <Fact>
+    Public Sub RepointsNotesDataFromTheImportedToTheTargetData()
+        Assert.EndsWith(" ON N.Data_NId = [_Data].Data_NId SET N.Data_NId = DD.Data_Nid;", NewQueries().IMP_Update_UTNotesData("UT_"))
+    End Sub
+
+    <Fact>
     Public Sub InsertsTheUnmatchedImportedNotes()
         Assert.Equal(" Insert into UT_Notes_en ( Profile_Nid,Classification_Nid,Notes, Notes_DateTime,Notes_Approved )  SELECT TN.NEW_Profile_Nid, TN.NEW_Classification_Nid, TN.Notes, TN.Notes_DateTime ,TN.Notes_Approved  FROM  Temp_Notes TN  WHERE(TN.Mapped = 0) ",
                      NewQueries().IMP_InsertInNotes("UT_", "_en"))
