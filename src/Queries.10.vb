@@ -259,7 +259,7 @@ Partial Public Class Queries
         End If
 
         If sTopicNid.Length > 0 Then
-            _SQLString = _SQLString & " where Topic_Nid=" & sTopicNid
+            _SQLString = _SQLString & If(sTopicName.Length > 0, " and", " where") & " Topic_Nid=" & sTopicNid
         End If
 
         Return _SQLString

@@ -110,14 +110,16 @@ Partial Public Class Queries
         _SQLString = _SQLString & " A.Area_Map, A.Area_Block, A.Area_Global, AL.Area_Level_Name "
         _SQLString = _SQLString & " FROM " & msTblPrefix & "Area" & mlngTbl_Suffix & " A, " & msTblPrefix & "Area_Level" & mlngTbl_Suffix & " AL"
         _SQLString = _SQLString & " WHERE AL.Area_Level=A.Area_Level "
-        _SQLString = _SQLString & " AND (A.Area_NId IN (" & sID & ")"
+        If sID.Length > 0 Then
+            _SQLString = _SQLString & " AND (A.Area_NId IN (" & sID & ")"
 
-        If eIDType = IDType.AREA_NID Then
-            _SQLString = _SQLString & ")"
-        ElseIf eIDType = IDType.PARENT_CHILD_NID Then
-            _SQLString = _SQLString & " OR A.Area_Parent_NId IN (" & sID & "))"
-        Else
-            _SQLString = _SQLString & ")"
+            If eIDType = IDType.AREA_NID Then
+                _SQLString = _SQLString & ")"
+            ElseIf eIDType = IDType.PARENT_CHILD_NID Then
+                _SQLString = _SQLString & " OR A.Area_Parent_NId IN (" & sID & "))"
+            Else
+                _SQLString = _SQLString & ")"
+            End If
         End If
 
         _SQLString = _SQLString & " ORDER BY A.Area_ID "
@@ -154,7 +156,8 @@ Partial Public Class Queries
             ElseIf eIDType = IDType.LAYER_NID Then
                 _SQLString = _SQLString & " AND Layer_NId in(" & sIDs & ")"
             ElseIf eIDType = IDType.FEATURE_NID Then
-                _SQLString = _SQLString & " AND Feature_Type_NId in(" & sIDs & ") AND Area_NId in(" & sAreaNIds & ")"
+                _SQLString = _SQLString & " AND Feature_Type_NId in(" & sIDs & ")"
+                If sAreaNIds.Length > 0 Then _SQLString = _SQLString & " AND Area_NId in(" & sAreaNIds & ")"
             End If
         End If
         Return _SQLString

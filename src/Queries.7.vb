@@ -433,8 +433,8 @@ Partial Public Class Queries
     End Function
 
     Public Function GetlinkIUS() As String
-        _SQLString = "Select * from _IUSUM Where Indicator_Nid <> ''  and Unit_NID  <> '' and Subgroup_Val_Nid" _
-            & " <> '' "
+        _SQLString = "Select * from _IUSUM Where Indicator_Nid <> 0  and Unit_NID  <> 0 and Subgroup_Val_Nid" _
+            & " <> 0 "
         Return _SQLString
     End Function
 

@@ -21,6 +21,11 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub GetsTheLinkedIUSByTheirNumericIds()
+        Assert.Equal("Select * from _IUSUM Where Indicator_Nid <> 0  and Unit_NID  <> 0 and Subgroup_Val_Nid <> 0 ", NewQueries().GetlinkIUS())
+    End Sub
+
+    <Fact>
     Public Sub ComparesAnIUSByGIdsOrByNames()
         Dim oQueries As Queries = NewQueries()
         Dim sByGIds As String = oQueries.CompareIUS("IG", "UG", "SG", True)
