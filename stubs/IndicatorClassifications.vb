@@ -1,5 +1,5 @@
 ' Stand-in for the outside assembly IndicatorClassifications, which no package registry serves:
-' only the members of its enum INFORMATION_TYPE that Queries.10.vb calls.
+' only the members of its enum INFORMATION_TYPE that Queries.InformationAndAssistant.vb calls.
 Namespace Global.IndicatorClassifications
     Public Enum INFORMATION_TYPE
         Indicator = 1
