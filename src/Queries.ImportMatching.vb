@@ -338,7 +338,7 @@ Partial Public Class Queries
         Return _SQLString
     End Function
     Public Function IMP_Update_IUS_Unmatched(ByVal sIGid As String, ByVal sUGid As String, ByVal sSGGid As String, ByVal iIUSNid As Integer) As String
-        _SQLString = "UPDATE _IUS " & "SET [_IUS].M_IUS_NID=" & CType(iIUSNid, String) & ", [_IUS].Mapped = -1 " & " Where [_IUS].S_I_GId =  '" & SqlText(sIGid) & "' And [_IUS].S_U_GId = '" & SqlText(sUGid) & "' And [_IUS].S_SG_Gid = '" & SqlText(sSGGid) & "'"
+        _SQLString = "UPDATE _IUS " & "SET [_IUS].M_IUS_NID=" & iIUSNid & ", [_IUS].Mapped = -1 " & " Where [_IUS].S_I_GId =  '" & SqlText(sIGid) & "' And [_IUS].S_U_GId = '" & SqlText(sUGid) & "' And [_IUS].S_SG_Gid = '" & SqlText(sSGGid) & "'"
         Return _SQLString
     End Function
 

@@ -14,7 +14,7 @@ Partial Public Class Queries
     Public Function CreateProfile(ByVal bOnline As Boolean, ByVal sTblPrefix As String, ByVal sLngCode As String, Optional ByVal iServerType As Integer = -1 _
                                   ) As String
         If (bOnline) Then
-            If iServerType = 3 Then 'MySql
+            If iServerType = DataAccessManager.DatabaseServerType.MySql Then
                 _SQLString = "CREATE TABLE " & sTblPrefix & "Notes_Profile (" _
                     & "Profile_NId int(4) NOT NULL AUTO_INCREMENT," _
                     & "PRIMARY KEY (Profile_NId)," _
@@ -49,7 +49,7 @@ Partial Public Class Queries
     Public Function CreateNotesData(ByVal bOnline As Boolean, ByVal sTblPrefix As String, ByVal sLngCode As String, Optional ByVal iServerType As Integer = -1 _
                                   ) As String
         If (bOnline) Then
-            If iServerType = 3 Then 'MySql
+            If iServerType = DataAccessManager.DatabaseServerType.MySql Then
                 _SQLString = "CREATE TABLE " & sTblPrefix & "Notes_Data (" _
                     & "Notes_Data_NId int(4) NOT NULL AUTO_INCREMENT," _
                     & "PRIMARY KEY (Notes_Data_NId)," _

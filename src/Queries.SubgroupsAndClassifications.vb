@@ -164,19 +164,19 @@ Partial Public Class Queries
                 "  AND IC1.IC_Type='"
 
         Select Case p_Classification
-            Case 0  'Sector
+            Case ClassificationType.Sector
                 strSQL &= "SC"
-            Case 2  'CF
+            Case ClassificationType.CF
                 strSQL &= "CF"
-            Case 6  'Convention
+            Case ClassificationType.Convention
                 strSQL &= "CN"
-            Case 1  'Goal
+            Case ClassificationType.Goal
                 strSQL &= "GL"
-            Case 5  'Institution
+            Case ClassificationType.Institution
                 strSQL &= "IT"
-            Case 4  'Source
+            Case ClassificationType.Source
                 strSQL &= "SR"
-            Case 3  'Theme
+            Case ClassificationType.Theme
                 strSQL &= "TH"
 
         End Select

@@ -1,6 +1,6 @@
 ' Stand-in for the outside assembly DataAccessManager, which no package registry serves:
-' only the member of its enum DatabaseServerType that Queries.InformationAndAssistant.vb calls. MySql is 3, the
-' value that Queries.NotesIconsSpreadsheet.vb tests for MySql.
+' only the member of its enum DatabaseServerType that Queries.InformationAndAssistant.vb and
+' Queries.NotesIconsSpreadsheet.vb call. MySql is 3.
 Namespace Global.DataAccessManager
     Public Enum DatabaseServerType
         MySql = 3
