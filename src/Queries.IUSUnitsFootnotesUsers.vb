@@ -65,9 +65,9 @@ Partial Public Class Queries
                                      Optional ByVal bUpdate As Boolean = False, Optional ByVal Lng As String = "") As String
         If Lng.Length = 0 Then Lng = mlngTbl_Suffix
         If bUpdate Then
-            Return "Update " & TablePrefix & "FootNote" & Lng & " Set Footnote = '" & QuoteText(sFootnotevalue) & "' Where Footnote_Nid =" & iFootnote_nid
+            Return "Update " & TablePrefix & "FootNote" & Lng & " Set Footnote = '" & SqlText(sFootnotevalue) & "' Where Footnote_Nid =" & iFootnote_nid
         Else
-            Return "Insert Into " & TablePrefix & "FootNote" & Lng & "(Footnote) Values('" & QuoteText(sFootnotevalue) & "')"
+            Return "Insert Into " & TablePrefix & "FootNote" & Lng & "(Footnote) Values('" & SqlText(sFootnotevalue) & "')"
         End If
     End Function
 
@@ -104,9 +104,9 @@ Partial Public Class Queries
         oStringBuilder.Append("SELECT UD.Access_To, U.User_NId, U.isAdmin " _
                 & " FROM [User] U , User_access UD " _
                 & " WHERE UD.User_NId = U.User_NId" _
-                & " AND UD.DB_Prefix = '" & QuoteText(sDataPrefix) & "'" _
-                & " AND U.User_Name = '" & QuoteText(sUserName) & "'" _
-                & " AND U.User_PWD = '" & QuoteText(sPassword) & "'")
+                & " AND UD.DB_Prefix = '" & SqlText(sDataPrefix) & "'" _
+                & " AND U.User_Name = '" & SqlText(sUserName) & "'" _
+                & " AND U.User_PWD = '" & SqlText(sPassword) & "'")
 
         sSQL = oStringBuilder.ToString
         oStringBuilder = Nothing
@@ -125,9 +125,9 @@ Partial Public Class Queries
                                & " U.Last_Login, U.Last_Logout " _
                                & " FROM User_Access U ," _
                                & " DB_Available_Databases DB" _
-                               & " WHERE U.User_NId = '" & QuoteText(sUserNId) & "'" _
+                               & " WHERE U.User_NId = '" & SqlText(sUserNId) & "'" _
                                & " AND U.DB_Nid = DB.AvlDB_NId " _
-                               & " AND DB.AvlDB_Prefix = '" & QuoteText(sDataPrefix) & "'")
+                               & " AND DB.AvlDB_Prefix = '" & SqlText(sDataPrefix) & "'")
 
         sSQL = oStringBuilder.ToString
         oStringBuilder = Nothing
@@ -148,15 +148,15 @@ Partial Public Class Queries
 
             oStringBuilder.Append("UPDATE User_Access SET Last_Login = '" _
                                 & Format(DateTime.Now, "MM.dd.yyyy hh:mm:ss tt") & "'")
-            oStringBuilder.Append(" WHERE User_NId = '" & QuoteText(sUserNId) & "'" _
-                                & " AND DB_Prefix = '" & QuoteText(sDataPrefix) & "'")
+            oStringBuilder.Append(" WHERE User_NId = '" & SqlText(sUserNId) & "'" _
+                                & " AND DB_Prefix = '" & SqlText(sDataPrefix) & "'")
 
         Else
 
             oStringBuilder.Append("UPDATE User_Access SET Last_Logout = '" _
                                 & Format(DateTime.Now, "MM.dd.yyyy hh:mm:ss tt") & "'")
-            oStringBuilder.Append(" WHERE User_NId = '" & QuoteText(sUserNId) & "'" _
-                                & "AND DB_Prefix = '" & QuoteText(sDataPrefix) & "'")
+            oStringBuilder.Append(" WHERE User_NId = '" & SqlText(sUserNId) & "'" _
+                                & "AND DB_Prefix = '" & SqlText(sDataPrefix) & "'")
 
         End If
 
@@ -185,14 +185,9 @@ Partial Public Class Queries
         Dim oStringBuilder As New StringBuilder
 
         oStringBuilder.Append("UPDATE User_Access SET Last_Logout = null ")
-        oStringBuilder.Append(" WHERE User_NId = '" & QuoteText(sUserNId) & "'" _
-                            & " AND DB_Prefix = '" & QuoteText(sDataPrefix) & "'")
+        oStringBuilder.Append(" WHERE User_NId = '" & SqlText(sUserNId) & "'" _
+                            & " AND DB_Prefix = '" & SqlText(sDataPrefix) & "'")
         Return oStringBuilder.ToString
-    End Function
-
-    Private Shared Function QuoteText(ByVal sValue As String) As String
-        If sValue Is Nothing Then Return ""
-        Return sValue.Replace("'", "''")
     End Function
 #End Region
 
@@ -216,7 +211,7 @@ Partial Public Class Queries
         End If
 
         If sSearch.Length > 0 Then
-            _SQLString = _SQLString & " And I.Indicator_Name like('%" & QuoteText(sSearch) & "%') "
+            _SQLString = _SQLString & " And I.Indicator_Name like('%" & SqlText(sSearch) & "%') "
         End If
         If sItmSortOrder.Length > 0 Then
             _SQLString = _SQLString & " Order By " & sItmSortOrder
@@ -250,15 +245,15 @@ Partial Public Class Queries
                     & " And IUS.SubGroup_Val_Nid=SG.SubGroup_Val_Nid "
         If eIDType = IDType.NAMEs Then
             _SQLString = _SQLString _
-               & " AND I.Indicator_Name='" & QuoteText(sInd) & "' " _
-               & " AND U.Unit_Name='" & QuoteText(sUnit) & "' " _
-               & " AND SG.Subgroup_Val='" & QuoteText(sSGVal) & "' "
+               & " AND I.Indicator_Name='" & SqlText(sInd) & "' " _
+               & " AND U.Unit_Name='" & SqlText(sUnit) & "' " _
+               & " AND SG.Subgroup_Val='" & SqlText(sSGVal) & "' "
 
         ElseIf eIDType = IDType.GIDs Then
             _SQLString = _SQLString _
-               & " AND I.Indicator_GId='" & QuoteText(sInd) & "' " _
-               & " AND U.Unit_GId='" & QuoteText(sUnit) & "' " _
-               & " AND SG.Subgroup_Val_GId ='" & QuoteText(sSGVal) & "' "
+               & " AND I.Indicator_GId='" & SqlText(sInd) & "' " _
+               & " AND U.Unit_GId='" & SqlText(sUnit) & "' " _
+               & " AND SG.Subgroup_Val_GId ='" & SqlText(sSGVal) & "' "
         End If
         Return _SQLString
 
@@ -414,7 +409,7 @@ Partial Public Class Queries
             ElseIf eIDType = IDType.NAMEs Then
                 _SQLString = _SQLString & " Where U.Unit_Name in(" & sIDs & ")"
             ElseIf eIDType = IDType.SEARCH Then
-                _SQLString = _SQLString & " Where U.Unit_Name like('%" & QuoteText(sIDs) & "%')"
+                _SQLString = _SQLString & " Where U.Unit_Name like('%" & SqlText(sIDs) & "%')"
             End If
         End If
         _SQLString = _SQLString & " ORDER BY U.Unit_Name"
@@ -424,24 +419,24 @@ Partial Public Class Queries
     Public Function DB_InsertUpdate_Unit(ByVal eQueryType As QueryType, ByVal sUnitName As String, ByVal sUnitGid As String, ByVal bUnitGlobal As Boolean, Optional ByVal sWhereFld As String = "", Optional ByVal sWhereFldVal As String = "") As String
         If eQueryType = QueryType.Insert Then
             _SQLString = "INSERT INTO [" & msTblPrefix & "Unit" & mlngTbl_Suffix & "] " _
-                & " (Unit_Name,Unit_GId,Unit_Global) Values('" & QuoteText(sUnitName) & "','" & QuoteText(sUnitGid) & "'," _
+                & " (Unit_Name,Unit_GId,Unit_Global) Values('" & SqlText(sUnitName) & "','" & SqlText(sUnitGid) & "'," _
                 & bUnitGlobal & ")"
         Else
             _SQLString = "UPDATE [" & msTblPrefix & "Unit" & mlngTbl_Suffix & "]" _
-                & " set Unit_Name='" & QuoteText(sUnitName) & "', " _
-                & " Unit_GId='" & QuoteText(sUnitGid) & "', Unit_Global=" & bUnitGlobal
+                & " set Unit_Name='" & SqlText(sUnitName) & "', " _
+                & " Unit_GId='" & SqlText(sUnitGid) & "', Unit_Global=" & bUnitGlobal
 
             If sWhereFld = "" Then
-                _SQLString = _SQLString & " WHERE Unit_GId='" & QuoteText(sUnitGid) & "'"
+                _SQLString = _SQLString & " WHERE Unit_GId='" & SqlText(sUnitGid) & "'"
             Else
-                _SQLString = _SQLString & " WHERE " & sWhereFld & "='" & QuoteText(sWhereFldVal) & "'"
+                _SQLString = _SQLString & " WHERE " & sWhereFld & "='" & SqlText(sWhereFldVal) & "'"
             End If
         End If
         Return _SQLString
     End Function
 
     Public Function DB_Delete_Unit(ByVal sGid As String) As String
-        _SQLString = "DELETE * FROM [" & msTblPrefix & "Unit" & mlngTbl_Suffix & "] WHERE Unit_GId='" & QuoteText(sGid) & "'"
+        _SQLString = "DELETE * FROM [" & msTblPrefix & "Unit" & mlngTbl_Suffix & "] WHERE Unit_GId='" & SqlText(sGid) & "'"
         Return _SQLString
     End Function
 #End Region

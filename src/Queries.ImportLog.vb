@@ -13,12 +13,12 @@ Partial Public Class Queries
                 If sIndicator_Gid.Length <> 0 Then
                     _SQLString = _SQLString & ",Indicator_Gid"
                 End If
-                _SQLString = _SQLString & ") Values (0,'" & EscapeLiteral(sIndicator_Name) & "'"
+                _SQLString = _SQLString & ") Values (0,'" & SqlText(sIndicator_Name) & "'"
                 If sIndicatorNID.Length <> 0 Then
                     _SQLString = _SQLString & "," & CType(sIndicatorNID, Integer)
                 End If
                 If sIndicator_Gid.Length <> 0 Then
-                    _SQLString = _SQLString & ",'" & EscapeLiteral(sIndicator_Gid) & "'"
+                    _SQLString = _SQLString & ",'" & SqlText(sIndicator_Gid) & "'"
                 End If
             Case "UNIT"
                 _SQLString = _SQLString & "_UnitUM (Mmap,Unit_Name "
@@ -28,12 +28,12 @@ Partial Public Class Queries
                 If sIndicator_Gid.Length <> 0 Then
                     _SQLString = _SQLString & ",Unit_Gid"
                 End If
-                _SQLString = _SQLString & ") Values (0,'" & EscapeLiteral(sIndicator_Name) & "'"
+                _SQLString = _SQLString & ") Values (0,'" & SqlText(sIndicator_Name) & "'"
                 If sIndicatorNID.Length <> 0 Then
                     _SQLString = _SQLString & "," & CType(sIndicatorNID, Integer)
                 End If
                 If sIndicator_Gid.Length <> 0 Then
-                    _SQLString = _SQLString & ",'" & EscapeLiteral(sIndicator_Gid) & "'"
+                    _SQLString = _SQLString & ",'" & SqlText(sIndicator_Gid) & "'"
                 End If
             Case "SUB"
                 _SQLString = _SQLString & "_SubgroupUM (Mmap,Subgroup_Val"
@@ -43,12 +43,12 @@ Partial Public Class Queries
                 If sIndicator_Gid.Length <> 0 Then
                     _SQLString = _SQLString & ",Subgroup_Val_Gid"
                 End If
-                _SQLString = _SQLString & ") Values (0,'" & EscapeLiteral(sIndicator_Name) & "'"
+                _SQLString = _SQLString & ") Values (0,'" & SqlText(sIndicator_Name) & "'"
                 If sIndicatorNID.Length <> 0 Then
                     _SQLString = _SQLString & "," & CType(sIndicatorNID, Integer)
                 End If
                 If sIndicator_Gid.Length <> 0 Then
-                    _SQLString = _SQLString & ",'" & EscapeLiteral(sIndicator_Gid) & "'"
+                    _SQLString = _SQLString & ",'" & SqlText(sIndicator_Gid) & "'"
                 End If
         End Select
         _SQLString = _SQLString & ")"
@@ -97,20 +97,20 @@ Partial Public Class Queries
         _SQLString = "Update "
         Select Case sTAbleName
             Case "IND"
-                _SQLString = _SQLString & "_Indicator set mName = '" & EscapeLiteral(sIndicatorName) & "' Where Indicator_Nid = " & (sTargetIndicatorId)
+                _SQLString = _SQLString & "_Indicator set mName = '" & SqlText(sIndicatorName) & "' Where Indicator_Nid = " & (sTargetIndicatorId)
             Case "UNIT"
-                _SQLString = _SQLString & "_Unit set mName = '" & EscapeLiteral(sIndicatorName) & "' Where Unit_Nid = " & (sTargetIndicatorId)
+                _SQLString = _SQLString & "_Unit set mName = '" & SqlText(sIndicatorName) & "' Where Unit_Nid = " & (sTargetIndicatorId)
             Case "SUB"
-                _SQLString = _SQLString & "_Subgroup set mName = '" & EscapeLiteral(sIndicatorName) & "' Where Subgroup_Val_Nid = " & (sTargetIndicatorId)
+                _SQLString = _SQLString & "_Subgroup set mName = '" & SqlText(sIndicatorName) & "' Where Subgroup_Val_Nid = " & (sTargetIndicatorId)
             Case "AREA"
-                _SQLString = _SQLString & "_area set mName = '" & EscapeLiteral(sIndicatorName) & "'"
+                _SQLString = _SQLString & "_area set mName = '" & SqlText(sIndicatorName) & "'"
                 If bGid Then
-                    _SQLString = _SQLString & " Where Area_Gid = '" & (EscapeLiteral(sTargetIndicatorId) & "'")
+                    _SQLString = _SQLString & " Where Area_Gid = '" & (SqlText(sTargetIndicatorId) & "'")
                 Else
                     _SQLString = _SQLString & " Where AREA_Nid = " & sTargetIndicatorId
                 End If
             Case "IUS"
-                _SQLString = _SQLString & "_Ius set mName = '" & EscapeLiteral(sIndicatorName) & "' Where IUSNId = " & (sTargetIndicatorId)
+                _SQLString = _SQLString & "_Ius set mName = '" & SqlText(sIndicatorName) & "' Where IUSNId = " & (sTargetIndicatorId)
         End Select
         Return _SQLString
 
@@ -120,28 +120,28 @@ Partial Public Class Queries
         _SQLString = "Update  "
         Select Case sTablename
             Case "IND"
-                _SQLString = _SQLString & "_IndicatorUM set MMap = 1,MMapto = '" & EscapeLiteral(sID) & "'"
+                _SQLString = _SQLString & "_IndicatorUM set MMap = 1,MMapto = '" & SqlText(sID) & "'"
                 If bGid Then
-                    _SQLString = _SQLString & " Where Indicator_GId = '" & EscapeLiteral(sName) & "'"
+                    _SQLString = _SQLString & " Where Indicator_GId = '" & SqlText(sName) & "'"
                 Else
-                    _SQLString = _SQLString & " Where Indicator_Name = '" & EscapeLiteral(sName) & "'"
+                    _SQLString = _SQLString & " Where Indicator_Name = '" & SqlText(sName) & "'"
                 End If
             Case "UNIT"
-                _SQLString = _SQLString & "_UnitUM set MMap = 1 ,MMapto = '" & EscapeLiteral(sID) & "'"
+                _SQLString = _SQLString & "_UnitUM set MMap = 1 ,MMapto = '" & SqlText(sID) & "'"
                 If bGid Then
-                    _SQLString = _SQLString & " Where Unit_GId = '" & EscapeLiteral(sName) & "'"
+                    _SQLString = _SQLString & " Where Unit_GId = '" & SqlText(sName) & "'"
                 Else
-                    _SQLString = _SQLString & " Where Unit_Name = '" & EscapeLiteral(sName) & "'"
+                    _SQLString = _SQLString & " Where Unit_Name = '" & SqlText(sName) & "'"
                 End If
             Case "AREA"
-                _SQLString = _SQLString & "_AreaUM set MMap = 1 , MMapto = '" & EscapeLiteral(sID) & "' Where Area_Id = '" & EscapeLiteral(sName) & "'"
+                _SQLString = _SQLString & "_AreaUM set MMap = 1 , MMapto = '" & SqlText(sID) & "' Where Area_Id = '" & SqlText(sName) & "'"
 
             Case "SUB"
-                _SQLString = _SQLString & "_SubgroupUM set MMap = 1 ,MMapto = '" & EscapeLiteral(sID) & "'"
+                _SQLString = _SQLString & "_SubgroupUM set MMap = 1 ,MMapto = '" & SqlText(sID) & "'"
                 If bGid Then
-                    _SQLString = _SQLString & " Where Subgroup_val_GId = '" & EscapeLiteral(sName) & "'"
+                    _SQLString = _SQLString & " Where Subgroup_val_GId = '" & SqlText(sName) & "'"
                 Else
-                    _SQLString = _SQLString & " Where Subgroup_val = '" & EscapeLiteral(sName) & "'"
+                    _SQLString = _SQLString & " Where Subgroup_val = '" & SqlText(sName) & "'"
                 End If
             Case "IUS"
                 _SQLString = _SQLString & "_IUSUM set MMap = 1 "
@@ -332,11 +332,11 @@ Partial Public Class Queries
         _SQLString = "Update _IUS"
         Select Case iVal
             Case 0
-                _SQLString = _SQLString & " set MIndName = '" & EscapeLiteral(sName) & "' Where Indicator_Nid = " & iId
+                _SQLString = _SQLString & " set MIndName = '" & SqlText(sName) & "' Where Indicator_Nid = " & iId
             Case 1
-                _SQLString = _SQLString & " set MUnitName = '" & EscapeLiteral(sName) & "' Where Unit_Nid = " & iId
+                _SQLString = _SQLString & " set MUnitName = '" & SqlText(sName) & "' Where Unit_Nid = " & iId
             Case 2
-                _SQLString = _SQLString & " set MSGName = '" & EscapeLiteral(sName) & "' Where Subgroup_Val_Nid = " & iId
+                _SQLString = _SQLString & " set MSGName = '" & SqlText(sName) & "' Where Subgroup_Val_Nid = " & iId
 
         End Select
 
@@ -361,7 +361,7 @@ Partial Public Class Queries
 
         _SQLString = _SQLString & ") "
 
-        _SQLString = _SQLString & " Values (0,'" & EscapeLiteral(sIndName) & "','" & EscapeLiteral(sUnitname) & "','" & EscapeLiteral(sSubName) & "','" & EscapeLiteral(sSource) & "'"
+        _SQLString = _SQLString & " Values (0,'" & SqlText(sIndName) & "','" & SqlText(sUnitname) & "','" & SqlText(sSubName) & "','" & SqlText(sSource) & "'"
         If iIndNId <> -1 Then
             _SQLString = _SQLString & ", " & iIndNId
         End If
@@ -377,8 +377,8 @@ Partial Public Class Queries
     End Function
 
     Public Function GetIUSFrom_IUSUM(ByVal sIndName As String, ByVal sUnitname As String, ByVal sSubName As String) As String
-        _SQLString = "Select * From _IUSUM Where MindName = '" & EscapeLiteral(sIndName) & "' and MUnitName = '" & EscapeLiteral(sUnitname) & "' and" _
-                    & " MSGName = '" & EscapeLiteral(sSubName) & "'"
+        _SQLString = "Select * From _IUSUM Where MindName = '" & SqlText(sIndName) & "' and MUnitName = '" & SqlText(sUnitname) & "' and" _
+                    & " MSGName = '" & SqlText(sSubName) & "'"
         Return _SQLString
     End Function
 
@@ -388,13 +388,13 @@ Partial Public Class Queries
             Select Case iVal
                 Case 0
                     _SQLString = _SQLString & " Indicator_Nid = " & iId & ""
-                    _SQLString = _SQLString & " Where MIndName = '" & EscapeLiteral(sName) & "'"
+                    _SQLString = _SQLString & " Where MIndName = '" & SqlText(sName) & "'"
                 Case 1
                     _SQLString = _SQLString & " Unit_Nid = " & iId
-                    _SQLString = _SQLString & " Where MUnitName = '" & EscapeLiteral(sName) & "'"
+                    _SQLString = _SQLString & " Where MUnitName = '" & SqlText(sName) & "'"
                 Case 2
                     _SQLString = _SQLString & " Subgroup_Val_Nid = " & iId
-                    _SQLString = _SQLString & " Where MSubName = '" & EscapeLiteral(sName) & "'"
+                    _SQLString = _SQLString & " Where MSubName = '" & SqlText(sName) & "'"
 
             End Select
         Else
@@ -403,13 +403,13 @@ Partial Public Class Queries
             Select Case iVal
                 Case 0
                     _SQLString = _SQLString & " Indicator_Nid = " & iId & ""
-                    _SQLString = _SQLString & " Where MIndName = '" & EscapeLiteral(sName) & "'"
+                    _SQLString = _SQLString & " Where MIndName = '" & SqlText(sName) & "'"
                 Case 1
                     _SQLString = _SQLString & " Unit_Nid = " & iId
-                    _SQLString = _SQLString & " Where MUnitName = '" & EscapeLiteral(sName) & "'"
+                    _SQLString = _SQLString & " Where MUnitName = '" & SqlText(sName) & "'"
                 Case 2
                     _SQLString = _SQLString & " Subgroup_Val_Nid = " & iId
-                    _SQLString = _SQLString & " Where MSGName = '" & EscapeLiteral(sName) & "'"
+                    _SQLString = _SQLString & " Where MSGName = '" & SqlText(sName) & "'"
 
             End Select
 
@@ -426,9 +426,9 @@ Partial Public Class Queries
 
     Public Function UpdateIusMMAP(ByVal sindicator As String, ByVal sunit As String, ByVal sSubgroup As String, ByVal sIUSNid As String) As String
         _SQLString = "Update _IUSUM set MMap = " & sIUSNid
-        _SQLString = _SQLString & " Where MIndNAme = '" & EscapeLiteral(sindicator) & "'"
-        _SQLString = _SQLString & " and MUnitName = '" & EscapeLiteral(sunit) & "'"
-        _SQLString = _SQLString & " and MSGName = '" & EscapeLiteral(sSubgroup) & "'"
+        _SQLString = _SQLString & " Where MIndNAme = '" & SqlText(sindicator) & "'"
+        _SQLString = _SQLString & " and MUnitName = '" & SqlText(sunit) & "'"
+        _SQLString = _SQLString & " and MSGName = '" & SqlText(sSubgroup) & "'"
         Return _SQLString
     End Function
 
@@ -469,7 +469,7 @@ Partial Public Class Queries
         sqlstring = " SELECT S.IC_Name, L_ICIUS.IC_NId, L_ICIUS.IUSNId, L_ICIUS.RecommendedSource, S.MNId, TIUS.Mapped AS TIUS_IUSNID " _
                     & "  INTO TEMP_IC_IUS "
         sqlstring = sqlstring & " FROM gtempIUSMapped AS TIUS INNER JOIN (_Source AS S INNER JOIN lnk_IC_IUS AS L_ICIUS ON S.IC_NId = L_ICIUS.IC_NId) ON TIUS.IUSNID = L_ICIUS.IUSNId "
-        sqlstring = sqlstring & " WHERE (((S.Mapped)=True   and  S.SrcDBName='" & EscapeLiteral(dDataBasePath) & "'));"
+        sqlstring = sqlstring & " WHERE (((S.Mapped)=True   and  S.SrcDBName='" & SqlText(dDataBasePath) & "'));"
 
         Return sqlstring
     End Function
@@ -481,12 +481,5 @@ Partial Public Class Queries
         sqlstring = sqlstring & " IC_IUS.RecommendedSource = TEMP_IC_IUS.RecommendedSource "
 
         Return sqlstring
-    End Function
-
-    Private Shared Function EscapeLiteral(ByVal value As String) As String
-        If value Is Nothing Then
-            Return value
-        End If
-        Return value.Replace("'", "''")
     End Function
 End Class

@@ -1,10 +1,5 @@
 Partial Public Class Queries
 
-    Private Shared Function SqlText(ByVal sValue As String) As String
-        If sValue Is Nothing Then Return sValue
-        Return sValue.Replace("'", "''")
-    End Function
-
     Public Function GetArea() As String
         _SQLString = "Select Distinct A.*  From " & TablePrefix & "Data D," & TablePrefix & "Area" & mlngTbl_Suffix & " A Where D.Area_Nid = A.Area_NId"
         Return _SQLString

@@ -123,20 +123,20 @@ Partial Public Class Queries
             Case 1
                 Select Case sTable
                     Case "IND"
-                        _SQLString &= "_Indicator I Where I.Indicator_Gid = '" & QuoteText(sNid) & "'"
+                        _SQLString &= "_Indicator I Where I.Indicator_Gid = '" & SqlText(sNid) & "'"
                     Case "UNIT"
-                        _SQLString &= "_Unit U Where U.Unit_Gid = '" & QuoteText(sNid) & "'"
+                        _SQLString &= "_Unit U Where U.Unit_Gid = '" & SqlText(sNid) & "'"
                     Case "SUB"
-                        _SQLString &= "_Subgroup S Where S.Subgroup_Val_Gid = '" & QuoteText(sNid) & "'"
+                        _SQLString &= "_Subgroup S Where S.Subgroup_Val_Gid = '" & SqlText(sNid) & "'"
                 End Select
             Case 2
                 Select Case sTable
                     Case "IND"
-                        _SQLString &= "_Indicator I Where I.Indicator_Name = '" & QuoteText(sNid) & "'"
+                        _SQLString &= "_Indicator I Where I.Indicator_Name = '" & SqlText(sNid) & "'"
                     Case "UNIT"
-                        _SQLString &= "_Unit U Where U.Unit_Name = '" & QuoteText(sNid) & "'"
+                        _SQLString &= "_Unit U Where U.Unit_Name = '" & SqlText(sNid) & "'"
                     Case "SUB"
-                        _SQLString &= "_Subgroup S Where S.Subgroup_Val = '" & QuoteText(sNid) & "'"
+                        _SQLString &= "_Subgroup S Where S.Subgroup_Val = '" & SqlText(sNid) & "'"
                 End Select
         End Select
 
@@ -150,7 +150,7 @@ Partial Public Class Queries
         _SQLString &= TablePrefix & "Unit" & mlngTbl_Suffix & " AS U ON IUS.Unit_NId = U.Unit_NId) INNER JOIN "
         _SQLString &= TablePrefix & "Subgroup_Vals" & mlngTbl_Suffix & " AS S ON IUS.Subgroup_Val_NId = S.Subgroup_Val_NId "
         ' All three GIDs must belong to the same IUS row for an IUSNId to be returned.
-        _SQLString &= "Where I.Indicator_GId = '" & QuoteText(sIndicator_Gid) & "' and U.Unit_GId = '" & QuoteText(sUnit_Gid) & "' and S.Subgroup_Val_GId ='" & QuoteText(sSubGroup_Gid) & "'"
+        _SQLString &= "Where I.Indicator_GId = '" & SqlText(sIndicator_Gid) & "' and U.Unit_GId = '" & SqlText(sUnit_Gid) & "' and S.Subgroup_Val_GId ='" & SqlText(sSubGroup_Gid) & "'"
         Return _SQLString
     End Function
 
@@ -159,7 +159,7 @@ Partial Public Class Queries
         'For links Update check if IUS present with same GID or not for a match value based on GID/Name .......
 
         _SQLString = "Select IUSNId From _IUS "
-        _SQLString &= " Where MIndName = '" & QuoteText(sIndName) & "'  AND MUnitName = '" & QuoteText(sUnitName) & "'  AND MSGName = '" & QuoteText(sSGName) & "' "
+        _SQLString &= " Where MIndName = '" & SqlText(sIndName) & "'  AND MUnitName = '" & SqlText(sUnitName) & "'  AND MSGName = '" & SqlText(sSGName) & "' "
 
         Return _SQLString
 
@@ -177,11 +177,11 @@ Partial Public Class Queries
         End Select
         ' MName is always written, even when sName is empty. An empty MName is what ClearValues
         ' with bwhere deletes.
-        _SQLString &= "set MName = '" & QuoteText(sName) & "'"
+        _SQLString &= "set MName = '" & SqlText(sName) & "'"
         ' CInt raises an error for non-numeric sNID. Empty sNID or sGid leaves the existing MNId
         ' or MGId unchanged.
         If sNID.Length <> 0 Then _SQLString &= ",MNId = " & CInt(sNID)
-        If sGid.Length <> 0 Then _SQLString &= ",MGId = '" & QuoteText(sGid) & "'"
+        If sGid.Length <> 0 Then _SQLString &= ",MGId = '" & SqlText(sGid) & "'"
         Select Case sTablename
             Case "IND"
                 _SQLString &= " Where Indicator_Nid = " & sTargetNid

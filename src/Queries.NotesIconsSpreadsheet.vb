@@ -3,12 +3,6 @@ Partial Public Class Queries
 #Region "/*-----METHODS-----*/"
 #Region " SQL Query Functions "
 
-    Private Shared Function SqlStringValue(ByVal value As String) As String
-        If value Is Nothing Then Return value
-        Return value.Replace("'", "''")
-    End Function
-
-
 #Region "Notes"
 
     Public Function CreateProfile(ByVal bOnline As Boolean, ByVal sTblPrefix As String, ByVal sLngCode As String, Optional ByVal iServerType As Integer = -1 _
@@ -183,7 +177,7 @@ Partial Public Class Queries
         " AS N INNER JOIN Temp_Notes AS TN ON (N.Classification_NId = TN.New_Classification_Nid) AND (N.Profile_NId = TN.New_Profile_Nid) " _
          & " SET TN.New_Notes_Nid = N.Notes_Nid , TN.Mapped=1 "
         If (Trim(dbName).Length > 0) Then
-            _SQLString = _SQLString & " , TN.DATABASENAME = '" & SqlStringValue(System.IO.Path.GetFileName(dbName)) & "'"
+            _SQLString = _SQLString & " , TN.DATABASENAME = '" & SqlText(System.IO.Path.GetFileName(dbName)) & "'"
         End If
         _SQLString = _SQLString & " where N.Notes=TN.notes"
         Return _SQLString
@@ -319,19 +313,19 @@ Partial Public Class Queries
     Function FetchAndUpdateIcons(ByVal iAction As Integer, ByVal sTblName As String, Optional ByVal sIconType As String = "", Optional ByVal iWidth As Integer = 0, Optional ByVal iHeight As Integer = 0, Optional ByVal sElement_Type As String = "", Optional ByVal sElement_Nid As String = "") As String
         Dim strSQLString As String = ""
         If iAction = 1 Then 'add
-            strSQLString = "INSERT INTO " & TablePrefix & sTblName & " (Icon_Type,Icon_Dim_W,Icon_Dim_H,Element_Type,Element_NId,Element_Icon) VALUES ('" & SqlStringValue(sIconType) & "'," & iWidth & "," & iHeight & ",'" & SqlStringValue(sElement_Type) & "'," & sElement_Nid & ",?)"
+            strSQLString = "INSERT INTO " & TablePrefix & sTblName & " (Icon_Type,Icon_Dim_W,Icon_Dim_H,Element_Type,Element_NId,Element_Icon) VALUES ('" & SqlText(sIconType) & "'," & iWidth & "," & iHeight & ",'" & SqlText(sElement_Type) & "'," & sElement_Nid & ",?)"
         ElseIf iAction = 2 Then
             If sIconType = "" Then
-                strSQLString = "UPDATE " & TablePrefix & sTblName & " set Element_Icon = @Element_Icon where Element_Type ='" & SqlStringValue(sElement_Type) & "' and Element_NId =" & sElement_Nid
+                strSQLString = "UPDATE " & TablePrefix & sTblName & " set Element_Icon = @Element_Icon where Element_Type ='" & SqlText(sElement_Type) & "' and Element_NId =" & sElement_Nid
             Else
-                strSQLString = "UPDATE " & TablePrefix & sTblName & " set Icon_Type ='" & SqlStringValue(sIconType) & "',Icon_Dim_W =" & iWidth & " ,Icon_Dim_H =" & iHeight & ",Element_Icon = ? where Element_Type ='" & SqlStringValue(sElement_Type) & "' and Element_NId =" & sElement_Nid
+                strSQLString = "UPDATE " & TablePrefix & sTblName & " set Icon_Type ='" & SqlText(sIconType) & "',Icon_Dim_W =" & iWidth & " ,Icon_Dim_H =" & iHeight & ",Element_Icon = ? where Element_Type ='" & SqlText(sElement_Type) & "' and Element_NId =" & sElement_Nid
             End If
         ElseIf iAction = 3 Then
-            strSQLString = "DELETE FROM " & TablePrefix & sTblName & " where Element_Type = '" & SqlStringValue(sElement_Type) & "' and Element_NId = " & sElement_Nid
+            strSQLString = "DELETE FROM " & TablePrefix & sTblName & " where Element_Type = '" & SqlText(sElement_Type) & "' and Element_NId = " & sElement_Nid
         ElseIf iAction = 4 Then
-            strSQLString = "Select Element_Icon,Element_NId,Icon_Dim_W,Icon_Dim_H,Icon_Type,Icon_NId  from " & TablePrefix & sTblName & " where Element_Type = '" & SqlStringValue(sElement_Type) & "' and Element_NId =" & sElement_Nid
+            strSQLString = "Select Element_Icon,Element_NId,Icon_Dim_W,Icon_Dim_H,Icon_Type,Icon_NId  from " & TablePrefix & sTblName & " where Element_Type = '" & SqlText(sElement_Type) & "' and Element_NId =" & sElement_Nid
         ElseIf iAction = 5 Then
-            strSQLString = "Select Element_NId from " & TablePrefix & sTblName & " where Element_Type = '" & SqlStringValue(sElement_Type) & "' AND Element_NId  =" & sElement_Nid
+            strSQLString = "Select Element_NId from " & TablePrefix & sTblName & " where Element_Type = '" & SqlText(sElement_Type) & "' AND Element_NId  =" & sElement_Nid
         End If
         Return strSQLString
     End Function
@@ -358,7 +352,7 @@ Partial Public Class Queries
             Else
                 strSQLString = strSQLString & ")"
             End If
-            strSQLString = strSQLString & " Values('" & SqlStringValue(sIndicatorid) & "','" & SqlStringValue(sTimeid) & "','" & SqlStringValue(sAreaid) & "','" & SqlStringValue(sSourceid) & "','" & SqlStringValue(sData) & "'," & iFootnotes    '* Corrected database type
+            strSQLString = strSQLString & " Values('" & SqlText(sIndicatorid) & "','" & SqlText(sTimeid) & "','" & SqlText(sAreaid) & "','" & SqlText(sSourceid) & "','" & SqlText(sData) & "'," & iFootnotes    '* Corrected database type
             If sStart_date.Length <> 0 Then
                 strSQLString = strSQLString & ",'" & CDate(sStart_date) & "'"
             End If
@@ -366,7 +360,7 @@ Partial Public Class Queries
                 strSQLString = strSQLString & ",'" & CDate(sEnd_Date) & "'"
             End If
             If sDenominator.Length <> 0 Then
-                strSQLString = strSQLString & ",'" & SqlStringValue(sDenominator) & "')"
+                strSQLString = strSQLString & ",'" & SqlText(sDenominator) & "')"
             Else
                 strSQLString = strSQLString & ")"
             End If
@@ -374,11 +368,11 @@ Partial Public Class Queries
         ElseIf eQueryType = QueryType.Update Then
             Dim strsqlstring As String = "Update " & TablePrefix & "Data Set "
             If sData.Length > 0 Then
-                strsqlstring = strsqlstring & " Data_value = '" & SqlStringValue(sData) & "'"
+                strsqlstring = strsqlstring & " Data_value = '" & SqlText(sData) & "'"
             End If
             If sDenominator.Length <> 0 Then
                 If sData.Length > 0 Then strsqlstring = strsqlstring & " , "
-                strsqlstring = strsqlstring & "Data_Denominator ='" & SqlStringValue(sDenominator) & "'"
+                strsqlstring = strsqlstring & "Data_Denominator ='" & SqlText(sDenominator) & "'"
             End If
             If iFootnotes <> -99 Then
                 If sData.Length > 0 Or sDenominator.Length <> 0 Then strsqlstring = strsqlstring & " , "
@@ -407,7 +401,7 @@ Partial Public Class Queries
 
     Function DxXLSGetIndicator(ByVal Indicator As String) As String
         _SQLString = "Select Indicator_Name, Indicator_Nid ,Indicator_GId From " _
-         & TablePrefix & "Indicator" & mlngTbl_Suffix & "  Where Indicator_Name like '%" & SqlStringValue(Indicator) & "%' ORDER BY Indicator_Name"
+         & TablePrefix & "Indicator" & mlngTbl_Suffix & "  Where Indicator_Name like '%" & SqlText(Indicator) & "%' ORDER BY Indicator_Name"
 
         Return _SQLString
     End Function
@@ -425,7 +419,7 @@ Partial Public Class Queries
         _SQLString = "Select A.Area_Name, A.Area_NId, A.Area_ID, A.Area_GId  From " & TablePrefix & "Area" & mlngTbl_Suffix & " A"
 
         If eIDType = IDType.NAMEs Then
-            _SQLString = _SQLString & " where A.Area_Name like '%" & SqlStringValue(search) & "%' "
+            _SQLString = _SQLString & " where A.Area_Name like '%" & SqlText(search) & "%' "
         ElseIf eIDType = IDType.PARENT Then
             _SQLString = _SQLString & " where A.Area_Parent_Nid = " & CInt(search) & " "
         End If
@@ -435,7 +429,7 @@ Partial Public Class Queries
     End Function
     Function DxXLSGetChildArea(ByVal ParentName As String) As String
         _SQLString = "Select A.*  From " & TablePrefix & "Area" & mlngTbl_Suffix & " A where A.Area_Parent_Nid in (Select A.Area_Nid From " _
-            & TablePrefix & "Area" & mlngTbl_Suffix & " A" & " where A.Area_Name='" & SqlStringValue(ParentName) & "')" _
+            & TablePrefix & "Area" & mlngTbl_Suffix & " A" & " where A.Area_Name='" & SqlText(ParentName) & "')" _
             & "  ORDER BY Area_Name"
 
         Return _SQLString
@@ -495,20 +489,20 @@ Partial Public Class Queries
     End Function
 
     Function DxXLSGetAreaID(ByVal AreaID As String) As String
-        _SQLString = "Select Area_nid from " & TablePrefix & "Area" & mlngTbl_Suffix & " where  Area_ID = '" & SqlStringValue(AreaID) & "'"
+        _SQLString = "Select Area_nid from " & TablePrefix & "Area" & mlngTbl_Suffix & " where  Area_ID = '" & SqlText(AreaID) & "'"
         Return _SQLString
     End Function
 
     Function DxXLSGetIUSNId(ByVal indicatorGID As String, ByVal unitGID As String, ByVal SGGID As String) As String
         _SQLString = "Select  IUS.IUSNId FROM " & TablePrefix & "Subgroup_Vals" & mlngTbl_Suffix & " AS SG INNER JOIN ( " _
                 & TablePrefix & "Unit" & mlngTbl_Suffix & " AS U INNER JOIN (" & TablePrefix & "Indicator" & mlngTbl_Suffix & " AS I INNER JOIN " & TablePrefix & "Indicator_Unit_Subgroup AS IUS ON I.Indicator_NId = IUS.Indicator_NId) ON U.Unit_NId = IUS.Unit_NId) ON SG.Subgroup_Val_NId = IUS.Subgroup_Val_NId where  "
-        _SQLString = _SQLString & " I.Indicator_GId= '" & SqlStringValue(indicatorGID) & "' and U.Unit_GID='" & SqlStringValue(unitGID) & "' and SG.Subgroup_Val_GId='" & SqlStringValue(SGGID) & "'"
+        _SQLString = _SQLString & " I.Indicator_GId= '" & SqlText(indicatorGID) & "' and U.Unit_GID='" & SqlText(unitGID) & "' and SG.Subgroup_Val_GId='" & SqlText(SGGID) & "'"
         Return _SQLString
     End Function
 
     Function DxXLSInsertSource(ByVal parentNID As String, ByVal gid As String, ByVal sourceName As String, ByVal sourceType As String) As String
         _SQLString = "INSERT INTO " & TablePrefix & "Indicator_classifications" & mlngTbl_Suffix & "(IC_Parent_Nid,IC_Name,IC_Type,IC_GId)"
-        _SQLString = _SQLString & " Values( '" & SqlStringValue(parentNID) & "' , '" & SqlStringValue(sourceName) & "' , '" & SqlStringValue(sourceType) & "' , '" & SqlStringValue(gid) & "' )"
+        _SQLString = _SQLString & " Values( '" & SqlText(parentNID) & "' , '" & SqlText(sourceName) & "' , '" & SqlText(sourceType) & "' , '" & SqlText(gid) & "' )"
         Return _SQLString
     End Function
 
@@ -516,11 +510,11 @@ Partial Public Class Queries
         Dim sqlrtn As String = String.Empty
         Select Case tabletype.ToLower
             Case "indicator"
-                sqlrtn = "Select count(*)  from " & TablePrefix & "Indicator" & mlngTbl_Suffix & " Where Indicator_GID='" & SqlStringValue(GID) & "' and Indicator_Name='" & SqlStringValue(name) & "'"
+                sqlrtn = "Select count(*)  from " & TablePrefix & "Indicator" & mlngTbl_Suffix & " Where Indicator_GID='" & SqlText(GID) & "' and Indicator_Name='" & SqlText(name) & "'"
             Case "unit"
-                sqlrtn = "Select count(*) from " & TablePrefix & "Unit" & mlngTbl_Suffix & " Where Unit_GID='" & SqlStringValue(GID) & "' and UNit_Name='" & SqlStringValue(name) & "'"
+                sqlrtn = "Select count(*) from " & TablePrefix & "Unit" & mlngTbl_Suffix & " Where Unit_GID='" & SqlText(GID) & "' and UNit_Name='" & SqlText(name) & "'"
             Case "subgroup"
-                sqlrtn = "Select  count(*) from " & TablePrefix & "Subgroup_vals" & mlngTbl_Suffix & " Where Subgroup_Val_GID='" & SqlStringValue(GID) & "' and Subgroup_Val='" & SqlStringValue(name) & "'"
+                sqlrtn = "Select  count(*) from " & TablePrefix & "Subgroup_vals" & mlngTbl_Suffix & " Where Subgroup_Val_GID='" & SqlText(GID) & "' and Subgroup_Val='" & SqlText(name) & "'"
         End Select
         Return sqlrtn
     End Function

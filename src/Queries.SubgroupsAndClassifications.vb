@@ -2,11 +2,6 @@ Option Strict Off
 Option Explicit On
 Partial Public Class Queries
 
-    Private Shared Function ToSqlLiteralText(ByVal value As String) As String
-        If value Is Nothing Then Return value
-        Return value.Replace("'", "''")
-    End Function
-
     Public Function Get_SubgroupValInfo_Ids(Optional ByVal sNIDs As String = "", Optional ByVal eIDType As IDType = Queries.IDType.NIDs) As String
         Me._SQLString = "SELECT SGV.Subgroup_Val_NId, SGV.Subgroup_Val, SGV.Subgroup_Val_GId, SGV.Subgroup_Val_Global, SGV.Subgroup_val_Sex, SGV.Subgroup_Val_Age, SGV.Subgroup_Val_Location, SGV.Subgroup_Val_Others FROM [" & msTblPrefix & "Subgroup_Vals" & mlngTbl_Suffix & "] SGV "
         If sNIDs.Length > 0 Then
@@ -17,7 +12,7 @@ Partial Public Class Queries
             ElseIf eIDType = Queries.IDType.NAMEs Then
                 _SQLString &= " WHERE SGV.Subgroup_Val in(" & sNIDs & ")"
             ElseIf eIDType = Queries.IDType.SEARCH Then
-                _SQLString &= " WHERE SGV.Subgroup_Val like('%" & ToSqlLiteralText(sNIDs) & "%')"
+                _SQLString &= " WHERE SGV.Subgroup_Val like('%" & SqlText(sNIDs) & "%')"
             End If
         End If
         _SQLString = _SQLString & " order by SGV.Subgroup_Val"
@@ -35,7 +30,7 @@ Partial Public Class Queries
             ElseIf eIDType = Queries.IDType.NAMEs Then
                 _SQLString &= " WHERE SG.Subgroup_Name in(" & sNIDs & ")"
             ElseIf eIDType = Queries.IDType.SEARCH Then
-                Me._SQLString = _SQLString & " Where SG.Subgroup_Name like('%" & ToSqlLiteralText(sSearch) & "%') And SG.Subgroup_Type =" & sNIDs
+                Me._SQLString = _SQLString & " Where SG.Subgroup_Name like('%" & SqlText(sSearch) & "%') And SG.Subgroup_Type =" & sNIDs
             End If
         End If
         If doSorting Then
@@ -52,18 +47,18 @@ Partial Public Class Queries
             Optional ByVal sWhereFld As String = "", _
             Optional ByVal sWhereFldVal As String = "") As String
         If eQueryType = Queries.QueryType.Insert Then
-            Me._SQLString = "INSERT INTO [" & msTblPrefix & "SubGroup" & mlngTbl_Suffix & "]  (Subgroup_Name,SubGroup_GId,SubGroup_Global, Subgroup_Type) Values('" & ToSqlLiteralText(sSubName) & "','" & ToSqlLiteralText(sSubGid) & "'," & bSubGlobal & "," & iSubGroupType & ")"
+            Me._SQLString = "INSERT INTO [" & msTblPrefix & "SubGroup" & mlngTbl_Suffix & "]  (Subgroup_Name,SubGroup_GId,SubGroup_Global, Subgroup_Type) Values('" & SqlText(sSubName) & "','" & SqlText(sSubGid) & "'," & bSubGlobal & "," & iSubGroupType & ")"
         Else
             Me._SQLString = "UPDATE [" & msTblPrefix & "SubGroup" & mlngTbl_Suffix & "] set  Subgroup_Name='" & _
-                    ToSqlLiteralText(sSubName) & "',   SubGroup_GId='" & _
-                    ToSqlLiteralText(sSubGid) & "', SubGroup_Global=" & _
+                    SqlText(sSubName) & "',   SubGroup_GId='" & _
+                    SqlText(sSubGid) & "', SubGroup_Global=" & _
                     bSubGlobal & ", Subgroup_Type=" & _
                     iSubGroupType
 
             If sWhereFld = "" Then
-                _SQLString &= " WHERE SubGroup_GId='" & ToSqlLiteralText(sSubGid) & "'"
+                _SQLString &= " WHERE SubGroup_GId='" & SqlText(sSubGid) & "'"
             Else
-                Me._SQLString &= " WHERE " & sWhereFld & "='" & ToSqlLiteralText(sWhereFldVal) & "'"
+                Me._SQLString &= " WHERE " & sWhereFld & "='" & SqlText(sWhereFldVal) & "'"
             End If
         End If
         Return _SQLString
@@ -101,7 +96,7 @@ Partial Public Class Queries
                 sFields &= ", Subgroup_Val_Others"
                 sFldVals &= ", " & iSubgroup_Val_Others
             End If
-            Me._SQLString = "INSERT INTO [" & msTblPrefix & "Subgroup_Vals" & mlngTbl_Suffix & "]  (Subgroup_Val, Subgroup_Val_GId, Subgroup_Val_Global" & sFields & ") Values('" & ToSqlLiteralText(sSGVName) & "','" & ToSqlLiteralText(sSGVGid) & "'," & bGlobal & sFldVals & ")"
+            Me._SQLString = "INSERT INTO [" & msTblPrefix & "Subgroup_Vals" & mlngTbl_Suffix & "]  (Subgroup_Val, Subgroup_Val_GId, Subgroup_Val_Global" & sFields & ") Values('" & SqlText(sSGVName) & "','" & SqlText(sSGVGid) & "'," & bGlobal & sFldVals & ")"
         Else
             If (iSubgroup_Val_Sex <> -1) Then
                 sUpdateFlds &= ", Subgroup_val_Sex=" & iSubgroup_Val_Sex
@@ -117,13 +112,13 @@ Partial Public Class Queries
             End If
 
             Me._SQLString = "UPDATE [" & msTblPrefix & "Subgroup_Vals" & mlngTbl_Suffix & "] set  Subgroup_Val='" & _
-                    ToSqlLiteralText(sSGVName) & "',   Subgroup_Val_Global=" & _
+                    SqlText(sSGVName) & "',   Subgroup_Val_Global=" & _
                     bGlobal & sUpdateFlds
 
             If sWhereFld = "" Then
-                _SQLString &= " WHERE Subgroup_Val_GId='" & ToSqlLiteralText(sSGVGid) & "'"
+                _SQLString &= " WHERE Subgroup_Val_GId='" & SqlText(sSGVGid) & "'"
             Else
-                Me._SQLString &= " WHERE " & sWhereFld & "='" & ToSqlLiteralText(sWhereFldVal) & "'"
+                Me._SQLString &= " WHERE " & sWhereFld & "='" & SqlText(sWhereFldVal) & "'"
             End If
         End If
         Return _SQLString
@@ -187,7 +182,7 @@ Partial Public Class Queries
         Dim strSQL As String
         strSQL = "SELECT IC.IC_NID, IC.IC_Name " & _
                 " FROM [" & msTblPrefix & "Indicator_Classifications" & mlngTbl_Suffix & "] IC" & _
-                " Where IC.IC_Name='" & ToSqlLiteralText(sName) & "' AND IC.IC_Parent_NId=" & iParentNId & " AND IC.IC_Type='"
+                " Where IC.IC_Name='" & SqlText(sName) & "' AND IC.IC_Parent_NId=" & iParentNId & " AND IC.IC_Type='"
         Select Case p_Classification
             Case ClassificationType.Sector
                 strSQL &= "SC"
@@ -250,7 +245,7 @@ Partial Public Class Queries
         End If
 
         If sSearchStr.Length > 0 Then
-            strSQL &= " AND IC_Name like '%" & ToSqlLiteralText(sSearchStr) & "%' "
+            strSQL &= " AND IC_Name like '%" & SqlText(sSearchStr) & "%' "
         End If
 
         strSQL &= " ORDER BY IC_Parent_NId, IC_Name"
@@ -323,7 +318,7 @@ Partial Public Class Queries
     Public Function DB_Update_ICName(ByVal sICName As String, ByVal iNid As Integer) As String
         Me._SQLString = "UPDATE [" & _
             msTblPrefix & "Indicator_Classifications" & mlngTbl_Suffix & "] set IC_Name='" & _
-                ToSqlLiteralText(sICName) & "' "
+                SqlText(sICName) & "' "
         _SQLString &= " WHERE IC_NId=" & iNid & ""
         Return _SQLString
     End Function
@@ -331,7 +326,7 @@ Partial Public Class Queries
         Dim strSQL As String
 
         If eQueryType = Queries.QueryType.Insert Then
-            strSQL = "INSERT INTO [" & msTblPrefix & "Indicator_Classifications" & mlngTbl_Suffix & "]  (IC_Parent_NId, IC_GId, IC_Name, IC_Global, IC_Info, IC_Type) Values(" & iParentNId & ",'" & ToSqlLiteralText(sClsfGId) & "','" & ToSqlLiteralText(sClsfName) & "'," & bGlobal & ", '" & ToSqlLiteralText(sClsfInfo) & "','"
+            strSQL = "INSERT INTO [" & msTblPrefix & "Indicator_Classifications" & mlngTbl_Suffix & "]  (IC_Parent_NId, IC_GId, IC_Name, IC_Global, IC_Info, IC_Type) Values(" & iParentNId & ",'" & SqlText(sClsfGId) & "','" & SqlText(sClsfName) & "'," & bGlobal & ", '" & SqlText(sClsfInfo) & "','"
             Select Case p_Classification
                 Case ClassificationType.Sector
                     strSQL &= "SC"
@@ -352,16 +347,16 @@ Partial Public Class Queries
         Else
             strSQL = "UPDATE [" & _
                 msTblPrefix & "Indicator_Classifications" & mlngTbl_Suffix & "] set IC_GId='" & _
-                    ToSqlLiteralText(sClsfGId) & "',  IC_Name='" & _
-                    ToSqlLiteralText(sClsfName) & "', IC_Info='" & _
-                    ToSqlLiteralText(sClsfInfo) & "', IC_Global=" & _
+                    SqlText(sClsfGId) & "',  IC_Name='" & _
+                    SqlText(sClsfName) & "', IC_Info='" & _
+                    SqlText(sClsfInfo) & "', IC_Global=" & _
                     bGlobal & ""
             strSQL &= " WHERE IC_NId=" & iNId & ""
         End If
         Return strSQL
     End Function
     Public Function DB_InsertUpdate_CF(ByVal sCFXML As String) As Object
-        Me._SQLString = "UPDATE " & msTblPrefix & "CF_FlowChart set CF_FlowChart='" & ToSqlLiteralText(sCFXML) & "'"
+        Me._SQLString = "UPDATE " & msTblPrefix & "CF_FlowChart set CF_FlowChart='" & SqlText(sCFXML) & "'"
         Return _SQLString
     End Function
     Public Function DB_Insert_IUS_IC(ByVal iIUSNId As Integer, ByVal iClasfNId As Integer) As Object
@@ -371,10 +366,10 @@ Partial Public Class Queries
     End Function
 
     Public Function DB_Update_IC_Info(ByVal sINFo As String, ByVal sID As String, Optional ByVal eIDType As IDType = Queries.IDType.NIDs) As String
-        Me._SQLString = "UPDATE " & msTblPrefix & "Indicator_Classifications" & mlngTbl_Suffix & " set IC_Info='" & ToSqlLiteralText(sINFo) & "'  WHERE "
+        Me._SQLString = "UPDATE " & msTblPrefix & "Indicator_Classifications" & mlngTbl_Suffix & " set IC_Info='" & SqlText(sINFo) & "'  WHERE "
         Select Case eIDType
             Case IDType.NAMEs
-                _SQLString &= "IC_Name='" & ToSqlLiteralText(sID) & "'"
+                _SQLString &= "IC_Name='" & SqlText(sID) & "'"
             Case IDType.NIDs
                 _SQLString &= "IC_NId=" & sID
         End Select

@@ -30,6 +30,11 @@ Partial Public Class Queries
         End Set
     End Property
 
+    Private Shared Function SqlText(ByVal sValue As String) As String
+        If sValue Is Nothing Then Return sValue
+        Return sValue.Replace("'", "''")
+    End Function
+
     Public Function Get_IndicatorInfo_Ids(Optional ByVal sIDs As String = "", Optional ByVal eIDType As IDType = IDType.NIDs, Optional ByVal sNotInIN As String = "", Optional ByVal bGetInfo As Boolean = True) As String
         _SQLString = "SELECT I.Indicator_NId, I.Indicator_Name, I.Indicator_GId "
         If bGetInfo = True Then
